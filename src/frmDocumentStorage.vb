@@ -475,6 +475,7 @@ exit_function:
             grdListing.AddNewMenu("-", "", "", True, Nothing, False, "")
             grdListing.AddNewMenu("Edit File Information", "mnuDocumentStorage_Edit", "mnuDocumentStorage_Edit", _eMode <> ICS_Enums.enumFormOpeningMode.View, AddressOf mnuEdit_Click, True, "")
             grdListing.AddNewMenu("View File Information", "mnuDocumentStorage_View", "mnuDocumentStorage_View", True, AddressOf mnuView_Click, True, "")
+            grdListing.AddNewMenu("Refresh", "mnuDocumentStorage_Refresh", "mnuDocumentStorage_Refresh", True, AddressOf mnuRefresh_Click, True, "")
             grdListing.AddNewMenu("-", "", "", True, Nothing, False, "")
             grdListing.AddNewMenu("Delete File", "mnuDocumentStorage_Delete", "mnuDocumentStorage_Delete", _eMode <> ICS_Enums.enumFormOpeningMode.View, AddressOf mnuDelete_Click, True, "")
 
