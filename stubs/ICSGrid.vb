@@ -96,6 +96,16 @@ Namespace ICSGrid
             ContextMenuStrip = New ContextMenuStrip
         End Sub
 
+        ''' <summary>A click on a cell makes its row current, without opening the cell editor.</summary>
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            Dim htiHit As HitTestInfo = HitTest(e.X, e.Y)
+            If htiHit.Type <> HitTestType.Cell Then
+                MyBase.OnMouseDown(e)
+            Else
+                CurrentRowIndex = htiHit.Row
+            End If
+        End Sub
+
         ''' <summary>-1 when the grid has no row.</summary>
         Public Shadows Property CurrentRowIndex As Integer
             Get
