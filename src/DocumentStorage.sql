@@ -96,7 +96,8 @@ INSERT INTO Messages (Code, Message) VALUES
     ('DocumentStorage_8', 'Unable to remove the file from the server.'),
     ('DocumentStorage_9', 'Unable to save the file on the server.'),
     ('frmDocumentStorage_1', 'The reference type {0} is not set up as a DOC_STORAGE_REF_TYPE parameter.'),
-    ('frmDocumentStorage_Maintain_1', 'The file {0} does not exist.');
+    ('frmDocumentStorage_Maintain_1', 'The file {0} does not exist.'),
+    ('ServerInterface_1', 'No file is stored on the server for document {0}.');
 
 INSERT INTO GridConfig (Name, SQL) VALUES ('frmDocumentStorage',
     'SELECT DOC.ID, DOC.Description, DOC.Filename, DOC.Filename_System, DOC.Notes, DOC.CategoryID,

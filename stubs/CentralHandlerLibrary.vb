@@ -21,7 +21,7 @@ Namespace CentralHandlerLibrary
             _dbcDatabase = dbcDatabase
             _UserID = lUserID
             _UserName = sUserName
-            _svrServer = New ServerInterface(sServerFolder)
+            _svrServer = New ServerInterface(sServerFolder, Me)
         End Sub
 
         Public ReadOnly Property DatabaseObject As iDatabaseInterface
@@ -72,14 +72,17 @@ Namespace CentralHandlerLibrary
     End Class
 
     ''' <summary>
-    ''' The document file server: each document is kept as sFolder\DatabaseCode\ID\Filename.
+    ''' The document file server: each document is kept as sFolder\DatabaseCode\ID\Filename. Its own
+    ''' message texts come through the handler that made it.
     ''' </summary>
     Public Class ServerInterface
         Private _sFolder As String
+        Private _chlHandler As Handler
         Private _sErrorMessage As String = ""
 
-        Public Sub New(ByVal sFolder As String)
+        Public Sub New(ByVal sFolder As String, ByVal chlHandler As Handler)
             _sFolder = sFolder
+            _chlHandler = chlHandler
         End Sub
 
         Public Function SaveDocumentStorage(ByVal typDocumentStorage As cls_DocumentStorage, ByVal sDatabaseCode As String) As Boolean
@@ -117,7 +120,7 @@ Namespace CentralHandlerLibrary
         Private Function StoredFolder(ByVal lID As Long, ByVal sDatabaseCode As String) As String
             Dim sDocumentFolder As String = DocumentFolder(lID, sDatabaseCode)
             If Not Directory.Exists(sDocumentFolder) OrElse Directory.GetFiles(sDocumentFolder).Length = 0 Then
-                Throw New FileNotFoundException("No file is stored on the server for document " & lID & ".")
+                Throw New FileNotFoundException(_chlHandler.GetMLMessage("ServerInterface_1", lID))
             End If
             Return sDocumentFolder
         End Function

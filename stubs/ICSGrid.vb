@@ -16,6 +16,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Inherits Component
         Implements ISupportInitialize
 
+        ' The settings are only held, so nothing waits for the designer to finish.
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 

@@ -185,6 +185,7 @@ Public Class JobTests
             Dim typA As cls_DocumentStorage = h.Seed("A")
             Dim typB As cls_DocumentStorage = h.Seed("B")
             Assert.True(typA.ID > 0 AndAlso typB.ID > typA.ID)
+            Assert.Equal("INSERT", h.Audit(typA.ID)("Action"))
             Assert.Equal("INSERT", h.Audit(typB.ID)("Action"))
             Dim sCopy As String = Path.Combine(h.Folder, "copy.txt")
             Assert.True(clsDocumentStorage.SaveFileToLocalDisk(typA.ID, sCopy, h.Connection))
