@@ -42,7 +42,6 @@ Namespace DBStructure
                                         ByVal vValue As Object, ByVal eReturnField As ReturnTypes, _
                                         ByVal bShowMessage As Boolean, ByVal bShowError As Boolean) As String
             Dim dbcDatabase As clsSQLiteDatabase = typConnection.dbcConnector
-            If TypeOf vValue Is [Enum] Then vValue = CLng(vValue)
             Dim dtsDataset As DataSet = dbcDatabase.GetDataSet("SELECT [" & eReturnField.ToString & "] FROM Param WHERE Param = @p0 AND [" & _
                                                                eSearchField.ToString & "] = @p1", sParam, vValue)
             Select Case dbcDatabase.DatasetIsEmpty(dtsDataset)

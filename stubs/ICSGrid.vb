@@ -118,10 +118,7 @@ Namespace ICSGrid
             End Set
         End Property
 
-        Public Property SQLVariables(ByVal sPlaceholder As String) As Object
-            Get
-                Return _dicSQLVariables(sPlaceholder)
-            End Get
+        Public WriteOnly Property SQLVariables(ByVal sPlaceholder As String) As Object
             Set(ByVal oValue As Object)
                 _dicSQLVariables(sPlaceholder) = oValue
             End Set
