@@ -153,6 +153,10 @@ Namespace ICSGrid
                 Exit Sub
             End If
             DataSource = dtsDataset.Tables(0).DefaultView
+            ' Mono's DataGrid moves to the first row added to an empty list before it rebuilds its
+            ' rows, throws, and leaves its private setting_current_cell flag set, so that it ignores
+            ' every later move of the current row. A row added clears the flag.
+            AddHandler dtsDataset.Tables(0).RowChanged, Sub(sender, e) If e.Action = DataRowAction.Add Then GetType(DataGrid).GetField("setting_current_cell", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(Me, False)
         End Sub
 
         ''' <summary>The index of a column as Item(row, column) takes it.</summary>

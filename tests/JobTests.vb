@@ -32,6 +32,13 @@ Public Class JobTests
             h.Open()
             Dim sFile As String = h.NewFile("spec.txt", "new content")
             h.Click("mnuDocumentStorage_New", Sub(frm) Host.Fill(frm, "Spec", "CO_TPI", "2", sFile))
+            h.Click("mnuDocumentStorage_New", Sub(frm) Host.Fill(frm, "Second", "CO_TPI", "1", h.NewFile("second.txt", "second")))
+            ' As a click on the second row does.
+            h.Storage.grdListing.CurrentRowIndex = 1
+            h.Click("mnuDocumentStorage_View", Sub(frm)
+                                                   Assert.Equal("Second", frm.Controls("txtDescription").Text)
+                                                   Host.Press(frm, "btnExit")
+                                               End Sub)
             With h.Listing.Rows(0)
                 Assert.Equal("Spec", .Item("Description"))
                 Assert.Equal("Third Party Inspection", .Item("CategoryDesc"))
@@ -40,7 +47,8 @@ Public Class JobTests
             End With
             Assert.True(h.Storage.Save(h.Connection))
 
-            With h.Rows("SELECT * FROM DocumentStorage").Cast(Of DataRow).Single
+            Assert.Equal({"Spec", "Second"}, h.Rows("SELECT Description FROM DocumentStorage ORDER BY ID").Cast(Of DataRow).Select(Function(r) r(0)))
+            With h.Rows("SELECT * FROM DocumentStorage ORDER BY ID")(0)
                 Assert.Equal(New Object() {"Spec", "spec.txt", sFile, 101L, 18L, 1L, "2", 1L, 1L},
                              { .Item("Description"), .Item("Filename"), .Item("Filename_System"), .Item("CategoryID"), .Item("ReferenceTypeID"),
                                .Item("ReferenceID"), .Item("VersionNo"), .Item("Active"), .Item("UserID")})
