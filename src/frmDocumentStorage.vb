@@ -383,6 +383,7 @@ exit_function:
                 If Not bWithinTxn Then
                     bTxnStarted = typConnection.dbcConnector.BeginTransaction
                     bOK = bTxnStarted
+                    If Not bOK Then GoTo exit_function
                 End If
 
                 For Each iKey As Long In _typDocumentStorage.Keys
@@ -406,7 +407,7 @@ exit_function:
                         Else
                             bOK = clsDocumentStorage.UpdateDocumentStorage(typDocumentStorage, _typDocumentStorage_Original(iKey), typConnection)
                         End If
-                    Else
+                    ElseIf Not typDocumentStorage._IsDeleted Then
                         bOK = clsDocumentStorage.InsertDocumentStorage(typDocumentStorage, typConnection)
                     End If
 
@@ -422,7 +423,7 @@ exit_function:
                     If bOK Then
                         bOK = typConnection.dbcConnector.CommitTransaction
                     Else
-                        _dbcConnector.RollbackTransaction()
+                        typConnection.dbcConnector.RollbackTransaction()
                     End If
                     ' Reset so the Catch block cannot roll back a transaction that has already
                     ' been committed or rolled back.
@@ -516,6 +517,7 @@ exit_function:
 
             'remove any new (unsaved) records from the buffer
             _typDocumentStorage = New Dictionary(Of Long, cls_DocumentStorage)
+            _typDocumentStorage_Original = New Dictionary(Of Long, cls_DocumentStorage)
 
         Catch ex As Exception
             _chlHandler.Err_Handler(System.Reflection.MethodInfo.GetCurrentMethod.Name, ex, MsgBoxStyle.Critical)

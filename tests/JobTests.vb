@@ -75,6 +75,12 @@ Public Class JobTests
                 Assert.StartsWith("Description: Old -> New; Reference type: 18 -> 18; Reference ID: 1 -> 1; Category: 101 -> 102; File: Old.txt -> v2.txt", .Item("Description"))
             End With
             Assert.Equal("second version", h.Stored(typDoc.ID))
+
+            ' After the host's refresh, the next edit is audited against the saved values.
+            h.Storage.RefreshData()
+            h.Click("mnuDocumentStorage_Edit", Sub(frm) Host.Fill(frm, "Newer", "DRAWING", "3"))
+            Assert.True(h.Storage.Save(h.Connection))
+            Assert.StartsWith("Description: New -> Newer; ", h.Audit(typDoc.ID)("Description"))
         End Using
     End Sub
 
@@ -136,6 +142,10 @@ Public Class JobTests
             Assert.Equal("Delete the document ""Gone""?", h.Handler.Messages.Last)
             Assert.Equal(1, h.Listing.Rows.Count)
             h.Handler.Reply = MsgBoxResult.Yes
+            h.Click("mnuDocumentStorage_Delete")
+            Assert.Equal(0, h.Listing.Rows.Count)
+            ' A file attached and deleted again before the save is never written.
+            h.Click("mnuDocumentStorage_New", Sub(frm) Host.Fill(frm, "Never saved", "CO_TPI", "1", h.NewFile("never.txt", "never")))
             h.Click("mnuDocumentStorage_Delete")
             Assert.Equal(0, h.Listing.Rows.Count)
             Assert.True(h.Storage.Save(h.Connection))

@@ -28,10 +28,16 @@ Public Class RuleTests
             h.Click("mnuDocumentStorage_Edit", Sub(frm) Host.Fill(frm, "After", "CO_TPI", "1"))
             h.Click("mnuDocumentStorage_New", Sub(frm) Host.Fill(frm, "New", "CO_TPI", "1", h.NewFile("n.txt", "n")))
             h.BreakServer()
-            Assert.False(h.Storage.Save(h.Connection))
-            Assert.EndsWith(h.Handler.ServerInterface.GetErrorMessage, h.Handler.Messages.Last)
-            Assert.Equal("Before", h.Rows("SELECT Description FROM DocumentStorage").Cast(Of DataRow).Single()(0))
-            Assert.Equal(1, h.Rows("SELECT * FROM AuditLog").Count)
+            ' The form's own connection, then another one on the same database that the caller passes.
+            For Each typConnection As DBStructure.clsConnectionVars In {h.Connection, DBStructure.clsCommonFunctions.InitialiseConnectionVar(h.Handler,
+                    New DBConnector.clsSQLiteDatabase(h.DatabaseFile), h.Handler.MultiLingualObject, New ManageParameters.clsManageParameters)}
+                Assert.False(h.Storage.Save(typConnection))
+                Assert.EndsWith(h.Handler.ServerInterface.GetErrorMessage, h.Handler.Messages.Last)
+                With typConnection.dbcConnector
+                    Assert.Equal("Before", .GetDataSet("SELECT Description FROM DocumentStorage").Tables(0).Rows.Cast(Of DataRow).Single()(0))
+                    Assert.Equal(1, .GetDataSet("SELECT * FROM AuditLog").Tables(0).Rows.Count)
+                End With
+            Next
         End Using
     End Sub
 
