@@ -15,7 +15,7 @@ Partial Public Class frmDocumentStorage
     ''' <summary>
     ''' Holds each record as it stood before its first edit. Save passes it to UpdateDocumentStorage
     ''' as the prior state for every positive key that is not deleted. Entries are added only in
-    ''' mnuEdit_Click, and RefreshData does not clear them.
+    ''' mnuEdit_Click, and RefreshData clears them with the buffer.
     ''' </summary>
     Private _typDocumentStorage_Original As New Dictionary(Of Long, cls_DocumentStorage)
     Private _lReferenceID As Long
