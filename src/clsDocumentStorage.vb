@@ -60,7 +60,7 @@ Public Class clsDocumentStorage
     ''' values in typDocumentStorage.
     ''' </summary>
     Public Shared Function UpdateDocumentStorage(ByVal typDocumentStorage As SystemPublicInterface.cls_DocumentStorage, _
-                                            ByVal _typDocumentStorage_Original As SystemPublicInterface.cls_DocumentStorage, _
+                                            ByVal typDocumentStorage_Original As SystemPublicInterface.cls_DocumentStorage, _
                                             ByVal typConnection As clsConnectionVars) As Boolean
         Dim bolRet As Boolean = False
 
@@ -70,7 +70,7 @@ Public Class clsDocumentStorage
             Dim sDescription As String = ""
 
             ' If the audit text cannot be built, nothing is written and False is returned.
-            If SetAuditReference_Description(typDocumentStorage, sReferenceCode, sDescription, typConnection, _typDocumentStorage_Original) = True Then
+            If SetAuditReference_Description(typDocumentStorage, sReferenceCode, sDescription, typConnection, typDocumentStorage_Original) = True Then
                 sSQL = GetSQL_Update_DocumentStorage(typDocumentStorage, typConnection)
                 ' The audit SQL is appended to the UPDATE so that ExecTransaction runs both in one
                 ' call. The row change and its audit entry are applied together or not at all.
@@ -603,13 +603,13 @@ Public Class clsDocumentStorage
     ''' Returns every document for the given ReferenceID and reference type. On error, the list is
     ''' empty after the error is reported.
     ''' </summary>
-    Public Shared Function GetDocumentStorageByDocIdAndType(ByVal lDocID As Long, ByVal sReferenceTypeId As String, ByVal typConnection As clsConnectionVars) As List(Of SystemPublicInterface.cls_DocumentStorage)
+    Public Shared Function GetDocumentStorageByDocIdAndType(ByVal lReferenceID As Long, ByVal sReferenceTypeId As String, ByVal typConnection As clsConnectionVars) As List(Of SystemPublicInterface.cls_DocumentStorage)
         Dim lstDocuments As New List(Of SystemPublicInterface.cls_DocumentStorage)
         Try
             Dim dsData As DataSet = Nothing
             ' Val reads only the leading number: "12abc" gives 12 and "abc" gives 0. CLng then
             ' rounds a fractional value, e.g. "3.7" gives 4.
-            Dim sSearchClause As String = String.Format(" WHERE ReferenceID={0} AND ReferenceTypeId={1}", lDocID, CLng(Val(sReferenceTypeId)))
+            Dim sSearchClause As String = String.Format(" WHERE ReferenceID={0} AND ReferenceTypeId={1}", lReferenceID, CLng(Val(sReferenceTypeId)))
             Dim sSQL As String = String.Empty
 
             sSQL = GetSQL_DocumentStorage(typConnection, sSearchClause)
