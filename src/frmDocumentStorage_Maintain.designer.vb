@@ -22,7 +22,7 @@ Partial Class frmDocumentStorage_Maintain
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.lblPackageNumberFrom = New System.Windows.Forms.Label()
+        Me.lblFile = New System.Windows.Forms.Label()
         Me.txtFile = New AdvancedTextBox.StdTextBox()
         Me.btnSave = New System.Windows.Forms.Button()
         Me.lblDescription = New System.Windows.Forms.Label()
@@ -40,14 +40,14 @@ Partial Class frmDocumentStorage_Maintain
         Me.ofdOpenDialog = New System.Windows.Forms.OpenFileDialog()
         Me.SuspendLayout()
         '
-        'lblPackageNumberFrom
+        'lblFile
         '
-        Me.lblPackageNumberFrom.Location = New System.Drawing.Point(11, 39)
-        Me.lblPackageNumberFrom.Name = "lblPackageNumberFrom"
-        Me.lblPackageNumberFrom.Size = New System.Drawing.Size(88, 20)
-        Me.lblPackageNumberFrom.TabIndex = 2
-        Me.lblPackageNumberFrom.Text = "File"
-        Me.lblPackageNumberFrom.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.lblFile.Location = New System.Drawing.Point(11, 39)
+        Me.lblFile.Name = "lblFile"
+        Me.lblFile.Size = New System.Drawing.Size(88, 20)
+        Me.lblFile.TabIndex = 2
+        Me.lblFile.Text = "File"
+        Me.lblFile.TextAlign = System.Drawing.ContentAlignment.MiddleRight
         '
         'txtFile
         '
@@ -215,7 +215,7 @@ Partial Class frmDocumentStorage_Maintain
         Me.Controls.Add(Me.lblNotes)
         Me.Controls.Add(Me.lblVersionNo)
         Me.Controls.Add(Me.lblCategory)
-        Me.Controls.Add(Me.lblPackageNumberFrom)
+        Me.Controls.Add(Me.lblFile)
         Me.Controls.Add(Me.txtNotes)
         Me.Controls.Add(Me.txtVersionNo)
         Me.Controls.Add(Me.txtCategory)
@@ -227,7 +227,7 @@ Partial Class frmDocumentStorage_Maintain
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents lblPackageNumberFrom As System.Windows.Forms.Label
+    Friend WithEvents lblFile As System.Windows.Forms.Label
     Friend WithEvents txtFile As AdvancedTextBox.StdTextBox
     Friend WithEvents btnSave As System.Windows.Forms.Button
     Friend WithEvents lblDescription As System.Windows.Forms.Label

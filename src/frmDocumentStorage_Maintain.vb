@@ -86,7 +86,7 @@ Friend Class frmDocumentStorage_Maintain
 #End Region
 
 
-    Private Sub frmDocumentStorage_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmDocumentStorage_Maintain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' Save is hidden here, so in view-only mode the dialog never returns OK.
             If Mode = enumFormOpeningMode.VIEW_ONLY Then
